@@ -6,19 +6,22 @@
 Module Device
 
     Sub Main(ByVal args As String())
-        Dim samples = System.IO.File.ReadAllLines(args(0)).Where(Function(line) line.Trim() <> "").ToArray()
+        Dim frames As New List(Of Byte())
+        For Each sample In System.IO.File.ReadAllLines(args(0)).Where(Function(line) line.Trim() <> "")
+            Dim frame As New List(Of Byte)
+            For Each value In sample.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+                frame.Add(CByte(CInt(value) Mod 256))
+                frame.Add(CByte(CInt(value) \ 256))
+            Next
+            frame.Add(255)
+            frame.Add(255)
+            frames.Add(frame.ToArray())
+        Next
 
         Using port As New System.IO.FileStream(args(1), System.IO.FileMode.Open, System.IO.FileAccess.Write)
             Do
-                For Each sample In samples
-                    Dim frame As New List(Of Byte)
-                    For Each value In sample.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
-                        frame.Add(CByte(CInt(value) Mod 256))
-                        frame.Add(CByte(CInt(value) \ 256))
-                    Next
-                    frame.Add(255)
-                    frame.Add(255)
-                    port.Write(frame.ToArray(), 0, frame.Count)
+                For Each frame In frames
+                    port.Write(frame, 0, frame.Length)
                     port.Flush()
                     System.Threading.Thread.Sleep(10)
                 Next
