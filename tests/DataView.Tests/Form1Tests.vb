@@ -25,6 +25,8 @@ Public Class Form1Tests
 
         Assert.True(form.Visible)
         Assert.Equal(names, form.ComboBox1.Items.Cast(Of String)())
+        ' tests/run runs this test once more where /dev holds no serial port: the list stays empty.
+        If names.Length = 0 Then Return
         Assert.Equal(0, form.ComboBox1.SelectedIndex)
         Assert.Equal(names(0), form.SerialPort1.PortName)
     End Sub
@@ -38,6 +40,16 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub OpenThenCloseWaitsForTheWaitingBytes()
+        ' A port that is gone stays closed: the form tells why and the button still reads OPEN.
+        form.SerialPort1.PortName = Environment.GetEnvironmentVariable("DEVICE_END") & ".gone"
+        Using closeMessage As New Windows.Forms.Timer() With {.Interval = 300, .Enabled = True}
+            AddHandler closeMessage.Tick, Sub() Application.OpenForms(Application.OpenForms.Count - 1).Close()
+            form.Button6.PerformClick()
+        End Using
+        Assert.False(form.SerialPort1.IsOpen)
+        Assert.Equal("OPEN", form.Button6.Text)
+        Assert.True(form.ComboBox1.Enabled)
+
         Open()
         Assert.True(form.SerialPort1.IsOpen)
         Assert.Equal("CLOSE", form.Button6.Text)
@@ -116,6 +128,16 @@ Public Class Form1Tests
         form.CheckBox1.Checked = False
         LetTimer1Redraw()
         Assert.False(ColourNear(x, y, Color.Yellow))
+
+        ' Each segment runs from the previous sample to this one, so one sample of 1024 among
+        ' zeros peaks at its own x on the top line. A window this wide spreads the samples apart.
+        form.Bounds = New Rectangle(0, 0, 8000, 700)
+        Receive(Frame(1024, 0, 0, 0, 0, 0, 0, 0).Concat(Enumerable.Repeat(Frame(0, 0, 0, 0, 0, 0, 0, 0), 10).SelectMany(Function(f) f)).ToArray())
+        form.CheckBox1.Checked = True
+        LetTimer1Redraw()
+        ' The write row is drawn at 1000, so the peak, 11 rows before it, is drawn at 989.
+        Dim peak = 989 * (form.PictureBox1.Width - 80) \ 1000 + 40
+        Assert.True(ColourNear(peak, 43, Color.Yellow))
     End Sub
 
     <Fact>
@@ -128,6 +150,13 @@ Public Class Form1Tests
         Dim y = form.PictureBox1.Height \ 2
         Assert.True(ColourNear(x, y + 10, Color.LightGray))
         Assert.True(ColourNear(x + 10, y, Color.LightGray))
+
+        ' Each redraw releases its buffer, graphics, font and pens: a hundred redraws add little memory.
+        Dim before = Process.GetCurrentProcess().WorkingSet64
+        For i = 1 To 100
+            form.Width += If(i Mod 2 = 0, 1, -1)
+        Next
+        Assert.True(Process.GetCurrentProcess().WorkingSet64 - before < 20 * 1024 * 1024)
     End Sub
 
     Private Sub Open()
