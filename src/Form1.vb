@@ -221,12 +221,11 @@ Public Class Form1
 
         my_BufferedGraphics.Graphics.DrawString((TimeString & title_seperator & DateString), font, Brushes.White, 0 + x_max_div_pix - div_x * font_y, 20)
 
-        ' 1024 \ 8 = 128, so the labels run 1024, 896, … 0. The loop runs 9 times, once per grid
-        ' line. Its literal 8 must match div_y.
-        scale_step = MAX_DATA_VALUE \ 8
+        ' 1024 \ 8 = 128, so the labels run 1024, 896, … 0, one per grid line.
+        scale_step = MAX_DATA_VALUE \ div_y
         scale_value = MAX_DATA_VALUE
 
-        For i_loop1 = 0 To 8
+        For i_loop1 = 0 To div_y
 
             my_BufferedGraphics.Graphics.DrawString(Str(scale_value), font, Brushes.LightGray, 2 * 2.857142857, (y_div_value * i_loop1) + (box_delta_y - font_y))
             scale_value = scale_value - scale_step
